@@ -30,9 +30,9 @@ Sub Main()
 
     ' open com port
     err = LepComOpen()
-    ' Any nonzero result counts as failure; after the message, execution still reaches the Enter
+    ' A result that is not above zero counts as failure; after the message, execution still reaches the Enter
     ' prompt.
-    If (err <> 0) Then
+    If (err <= 0) Then
             Console.WriteLine( "Unable to open LEP device." )
     End If
 
