@@ -28,12 +28,16 @@ int main(int argc, char **argv)
     /* Held open here, so that the device side never hangs up while COMMAND runs. */
     open(ptsname(m), O_RDWR | O_NOCTTY | O_CLOEXEC);
     setenv("LEPCOM_PORT", ptsname(m), 1);
-    if ((pid = fork()) == 0) {
+    if ((pid = fork()) < 0) {
+        perror("lepdev");
+        return 1;
+    }
+    if (pid == 0) {
         execvp(argv[2], argv + 2);
         perror(argv[2]);
         _exit(127);
     }
-    while (pid > 0 && waitpid(pid, &status, WNOHANG) == 0) {
+    while (waitpid(pid, &status, WNOHANG) == 0) {
         struct pollfd p = { m, POLLIN, 0 };
 
         if (poll(&p, 1, 100) <= 0 || read(m, &c, 1) != 1)
@@ -47,10 +51,6 @@ int main(int argc, char **argv)
         n = 0;
         if (!strcmp(line, "ver"))
             dprintf(m, "%s\r\n", argv[1]);
-    }
-    if (pid < 0) {
-        perror("lepdev");
-        return 1;
     }
     return WIFEXITED(status) ? WEXITSTATUS(status) : 128 + WTERMSIG(status);
 }

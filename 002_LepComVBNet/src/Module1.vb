@@ -30,8 +30,8 @@ Sub Main()
 
     ' open com port
     err = LepComOpen()
-    ' A result that is not above zero counts as failure; after the message, execution still reaches the Enter
-    ' prompt.
+    ' A result not above zero counts as failure; after the message, execution still reaches the
+    ' Enter prompt.
     If (err <= 0) Then
             Console.WriteLine( "Unable to open LEP device." )
     End If
