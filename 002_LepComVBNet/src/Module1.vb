@@ -6,15 +6,15 @@ Imports System.Text.StringBuilder
 Module Module1
 
 ' LepCom API calls
-Private Declare Function LepComShowSetup Lib "LEPCOM.DLL" Alias "LepComShowSetup" () As Long
-Private Declare Function LepComOpen Lib "LEPCOM.DLL" Alias "LepComOpen" () As Long
-Private Declare Function LepComClose Lib "LEPCOM.DLL" Alias "LepComClose" () As Long
-Private Declare Function LepComWrite Lib "LEPCOM.DLL" Alias "LepComWrite" (ByVal str As Text.StringBuilder, ByVal size As Long) As Long
-Private Declare Function LepComWriteString Lib "LEPCOM.DLL" Alias "LepComWriteString" (ByVal str As Text.StringBuilder) As Long
-Private Declare Function LepComRead Lib "LEPCOM.DLL" Alias "LepComRead" (ByVal str As Text.StringBuilder, ByVal size As Long) As Long
+Private Declare Function LepComShowSetup Lib "LEPCOM.DLL" Alias "LepComShowSetup" () As Integer
+Private Declare Function LepComOpen Lib "LEPCOM.DLL" Alias "LepComOpen" () As Integer
+Private Declare Function LepComClose Lib "LEPCOM.DLL" Alias "LepComClose" () As Integer
+Private Declare Function LepComWrite Lib "LEPCOM.DLL" Alias "LepComWrite" (ByVal str As Text.StringBuilder, ByVal size As Integer) As Integer
+Private Declare Function LepComWriteString Lib "LEPCOM.DLL" Alias "LepComWriteString" (ByVal str As Text.StringBuilder) As Integer
+Private Declare Function LepComRead Lib "LEPCOM.DLL" Alias "LepComRead" (ByVal str As Text.StringBuilder, ByVal size As Integer) As Integer
 Private Declare Function LepComReadString Lib "LEPCOM.DLL" Alias "LepComReadString" (ByVal str As Text.StringBuilder, ByVal size As Long) As Long
 Private Declare Function LepComGetRxLen Lib "LEPCOM.DLL" Alias "LepComGetRxLen" (ByVal mode As Long) As Long
-Private Declare Function LepComWait4LF Lib "LEPCOM.DLL" Alias "LepComWait4LF" (ByVal TimeOut As Long) As Long
+Private Declare Function LepComWait4LF Lib "LEPCOM.DLL" Alias "LepComWait4LF" (ByVal TimeOut As Integer) As Integer
 
 Sub Main()
     
@@ -30,10 +30,12 @@ Sub Main()
 
     ' open com port
     err = LepComOpen()
-    ' A result not above zero counts as failure; after the message, execution still reaches the
-    ' Enter prompt.
+    ' A result not above zero counts as failure; after the message, execution still reaches the Enter
+    ' prompt.
     If (err <= 0) Then
             Console.WriteLine( "Unable to open LEP device." )
+    Else
+        LepComClose() ' close com port
     End If
 
     Console.WriteLine("Press Enter to Continue")
